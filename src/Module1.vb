@@ -47,7 +47,7 @@ Module Module1
     Public I_host As String
     Public I_user As String
     Public D_db As String
-    Public I_lang As String
+    Public I_lang As String = "fr"
     Public I_auto As Boolean
     Public I_Frequence As Decimal
     Public AMJ As String ' Année Mois Jour dernier enregistrement noaa excecuté

@@ -623,6 +623,7 @@ Public Class formexe
         NotifyIcon2.Icon = My.Resources.noaa
         Drivers()
         Lit_db()
+        ChargeLang()
         If I_auto Then
             Lance()
         End If
@@ -737,7 +738,7 @@ Public Class formexe
             Reader = cmd.ExecuteReader
             Reader.Read()
             LastDataTstamp = CULng(Reader("tstamp"))
-            Dim s1 As String = Reader("amj")
+            Dim s1 As String = Reader("recdatetz")
             date_annee = s1.Substring(0, 4)
             date_mois = s1.Substring(4, 2)
             Reader.Close()
@@ -939,7 +940,7 @@ Public Class formexe
     ''' </summary>
     Public Sub Quitte_prog()
         Try
-            Shell_NotifyIcon(NIM_DELETE, IconeT)
+            Shell_NotifyIcon(SUPPRIME, IconeT)
             Ecrit_db()
             Try
                 D_DéConnexion_db()

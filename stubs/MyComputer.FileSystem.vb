@@ -1,0 +1,14 @@
+' Stand-in for My.Computer.FileSystem of Visual Basic's run-time library, for the one DeleteFile
+' form the program calls: Mono's runtime throws DirectoryNotFoundException on it for a plain file.
+' There is no recycle bin or dialog here: the file is removed.
+Namespace My
+    Partial Friend Class MyComputer
+        Public Shadows ReadOnly Property FileSystem As New FileSystemSubstitut
+    End Class
+
+    Friend Class FileSystemSubstitut
+        Public Sub DeleteFile(file As String, showUI As FileIO.UIOption, recycle As FileIO.RecycleOption)
+            IO.File.Delete(file)
+        End Sub
+    End Class
+End Namespace
