@@ -7,10 +7,6 @@
 ' </auto-generated>
 '------------------------------------------------------------------------------
 
-Option Strict On
-Option Explicit On
-
-
 Namespace My
 
     'REMARQUE : ce fichier étant généré automatiquement, ne le modifiez pas directement.  Pour apporter des modifications,
