@@ -49,10 +49,9 @@ Module Banc
     ''' <summary>
     ''' Un relevé de la station : heure locale hhmm du jour amj, températures t() et humidités h() des sondes 1 à 4.
     ''' </summary>
-    Function Releve(tstamp As Long, amj As String, hhmm As String, t() As Object, h() As Object) As Long
+    Sub Releve(tstamp As Long, amj As String, hhmm As String, t() As Object, h() As Object)
         Sql("INSERT INTO data VALUES (?,?,?,?,?,?,?,?,?,?,?)", tstamp, CLng(amj & hhmm), amj, t(0), t(1), t(2), t(3), h(0), h(1), h(2), h(3))
-        Return tstamp
-    End Function
+    End Sub
 
     Function Ligne(amj As String) As Dictionary(Of String, Object)
         Using c = Connexion(), cmd As New OdbcCommand("SELECT * FROM minimaxibis WHERE AMJ = ?", c)
