@@ -39,7 +39,7 @@ Module litDB
       ' Lets the label repaint before the long rebuild starts.
       Application.DoEvents()
     Catch ex As Exception
-      oldtstamp = 0
+      Dim s = "ff"
     End Try
 
     Try
@@ -86,7 +86,7 @@ Module litDB
               annee = .AMJ.Substring(0, 4)
               mois = .AMJ.Substring(4, 2)
               jour = .AMJ.Substring(6, 2)
-              .recdateTZ = AMJ & "0000"
+              .recdateTZ = .AMJ & "0000"
               .recdateUTC = DatTZ2DatUTC(annee, mois, jour)
               .Tstamp = MyCommand("tstamp")
               .gMax_T1.valeur = MyCommand("Max_T1") 'maxima
@@ -139,6 +139,7 @@ Module litDB
         Log(Now.ToString & "Lecture data " & vbCr & select_String & vbCr & ex.ToString)
         Dim s As String = "ff"
       End Try
+    MyCommand.Close()
     Return True
   End Function
   ''' <summary>
@@ -179,6 +180,7 @@ Module litDB
 
       Catch ex As Exception
         Dim s = "ff"
+        Reader.Close()
       End Try
   End Sub
   ''' <summary>
@@ -211,6 +213,7 @@ Module litDB
 
       Catch ex As Exception
         Dim s = "ff"
+        Reader.Close()
       End Try
   End Sub
   ''' <summary>
@@ -243,6 +246,7 @@ Module litDB
 
       Catch ex As Exception
         Dim s = "ff"
+        Reader.Close()
       End Try
   End Sub
   ''' <summary>
@@ -275,6 +279,7 @@ Module litDB
 
     Catch ex As Exception
       Dim s = "ff"
+      Reader.Close()
     End Try
   End Sub
   ''' <summary>
@@ -307,6 +312,7 @@ Module litDB
 
     Catch ex As Exception
       Dim s = "ff"
+      Reader.Close()
     End Try
   End Sub
   ''' <summary>
@@ -338,6 +344,7 @@ Module litDB
 
     Catch ex As Exception
       Dim s = "ff"
+      Reader.Close()
     End Try
   End Sub
   ''' <summary>
@@ -369,6 +376,7 @@ Module litDB
 
     Catch ex As Exception
       Dim s = "ff"
+      Reader.Close()
     End Try
   End Sub
   ''' <summary>
@@ -400,6 +408,7 @@ Module litDB
 
     Catch ex As Exception
       Dim s = "ff"
+      Reader.Close()
     End Try
   End Sub
 End Module

@@ -160,9 +160,9 @@ Recom:      Try
             Catch ex
                 nb += 1
                 If nb = 60 Then
-                    ' The password is masked before it is written to the log.
+                    ' The password is masked before it is written to the log and shown.
                     Log(Now.ToString & "Connection KO, paramètres invalides" & vbCr & db_D.ConnectionString.Replace(";PWD=" & I_pw & ";", ";PWD=****;") & vbCr & ex.ToString)
-                    rep = MsgBox("Connection KO, après 3 minutes" & vbCr & db_D.ConnectionString & vbCr & ex.ToString, MsgBoxStyle.Information, "OK")
+                    rep = MsgBox("Connection KO, après 3 minutes" & vbCr & db_D.ConnectionString.Replace(";PWD=" & I_pw & ";", ";PWD=****;") & vbCr & ex.ToString, MsgBoxStyle.Information, "OK")
                     db_D = Nothing
                     Return False
                 End If

@@ -607,7 +607,12 @@ Public Class formexe
 
     Private Sub EffaceToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles EffaceToolStripMenuItem.Click
 
-        My.Computer.FileSystem.DeleteFile(NOAA_MIN_MAX_LOG, FileIO.UIOption.AllDialogs, FileIO.RecycleOption.SendToRecycleBin)
+        ' A cancelled confirmation or a log already gone throws; the log is then left as it is.
+        Try
+            My.Computer.FileSystem.DeleteFile(NOAA_MIN_MAX_LOG, FileIO.UIOption.AllDialogs, FileIO.RecycleOption.SendToRecycleBin)
+        Catch ex As Exception
+            Dim ss As String = "ff"
+        End Try
 
     End Sub
 

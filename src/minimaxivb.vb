@@ -26,9 +26,9 @@ Module minimaxivb
                 Dim table_E As String = Reader("table_name").ToString
                 Reader.Close()
             Catch ex As Exception
-                ' The result of the creation is not checked, so the function still returns True
-                ' after a failed CREATE.
-                CreateTable_minimaxi()
+                ' The reader is closed before the creation, whose result is returned.
+                Reader.Close()
+                Return CreateTable_minimaxi()
             End Try
         Catch ex As Exception
             Dim qdd As String = "ff"
@@ -203,11 +203,11 @@ Module minimaxivb
             ' than 8 characters throws here, after the row is already written.
             formexe.Lastrec_noaa.Text = DR_j.AMJ.Substring(6, 2) & "/" & DR_j.AMJ.Substring(4, 2) & "/" & DR_j.AMJ.Substring(0, 4)
         Catch ex As Exception
-            ' Any failure is only logged, with the full query text, and the function still returns
-            ' True.
+            ' Any failure is logged, with the full query text, and the function returns False.
             Log("Erreur enregistrement minmax !!!" & vbCr & sqlQuery & vbCr & ex.ToString)
             Dim xquer As String = ex.Message
             xquer = "ff"
+            Return False
 
         End Try
         Application.DoEvents()

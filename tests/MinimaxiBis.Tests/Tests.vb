@@ -37,6 +37,7 @@ Public Class Logs
         Assert.True(File.Exists(NOAA_MIN_MAX_LOG))
         f.EffaceToolStripMenuItem.PerformClick()
         Assert.False(File.Exists(NOAA_MIN_MAX_LOG))
+        f.EffaceToolStripMenuItem.PerformClick() ' le log n'existe plus : rien ne doit s'échapper
     End Sub
 End Class
 
@@ -90,6 +91,8 @@ Public Class Chargement
         Verifie("20240115", hiver, 202401142300)
         Verifie("20240715", ete, 202407142200)
         Assert.Equal({"202407152000", "15/07/2024"}, {f.Last_TS.Text, f.Lastrec_noaa.Text})
+        Assert.Equal("2024", date_annee) ' TestData
+        Assert.Equal({"202401150000", "202407150000"}, DataRecord_Jour.Select(Function(d) d.recdateTZ))
 
         ' Un relevé de 22:00 arrive : nouveau maximum de la sonde 1, le reste dans les bornes du jour.
         Releve(1721073600, "20240715", "2200", {20.0, 6.0, 7.0, 9.0}, {30, 40, 56, 60})
@@ -111,6 +114,34 @@ Public Class Chargement
         Assert.NotNull(Ligne("20240115"))
         Assert.Null(Ligne("20240116"))
         Assert.Contains("champs data", File.ReadAllText(NOAA_MIN_MAX_LOG))
+    End Sub
+
+    <Fact>
+    Sub Table_exists_referme_son_lecteur_et_un_INSERT_refuse_rend_False()
+        Regle(Fenetre())
+        Assert.True(Table_exists("minimaxibis"))
+        Assert.True(Reader.IsClosed)
+        Assert.False(Insert_MiniMaxi(New _Datarecord_Jour With {.AMJ = "20240115"})) ' heures vides : INSERT refusé
+    End Sub
+
+    <Fact>
+    Sub Sans_serveur_Test_Connection_renonce_sans_montrer_le_mot_de_passe()
+        Dim f = Fenetre()
+        Regle(f)
+        f.Port.Text = "3307" ' personne n'écoute ici
+        Dim message As String = Nothing
+        Dim t As New Timer With {.Interval = 500}
+        AddHandler t.Tick, Sub()
+                               For Each b In Application.OpenForms.Cast(Of Form)().Where(Function(o) o.GetType().Name = "MessageBoxForm").ToList()
+                                   message = CStr(b.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(b))
+                                   b.Close()
+                               Next
+                           End Sub
+        t.Start()
+        Assert.False(f.Test_Connection()) ' 60 essais, environ 3 minutes
+        t.Stop()
+        Assert.Contains("PWD=****;", message)
+        Assert.DoesNotContain("PWD=minimaxi", message)
     End Sub
 
     <Fact>
