@@ -161,8 +161,9 @@ Recom:      Try
                 nb += 1
                 If nb = 60 Then
                     ' The password is masked before it is written to the log and shown.
-                    Log(Now.ToString & "Connection KO, paramètres invalides" & vbCr & db_D.ConnectionString.Replace(";PWD=" & I_pw & ";", ";PWD=****;") & vbCr & ex.ToString)
-                    rep = MsgBox("Connection KO, après 3 minutes" & vbCr & db_D.ConnectionString.Replace(";PWD=" & I_pw & ";", ";PWD=****;") & vbCr & ex.ToString, MsgBoxStyle.Information, "OK")
+                    Dim chaine_masquee As String = db_D.ConnectionString.Replace(";PWD=" & I_pw & ";", ";PWD=****;")
+                    Log(Now.ToString & "Connection KO, paramètres invalides" & vbCr & chaine_masquee & vbCr & ex.ToString)
+                    rep = MsgBox("Connection KO, après 3 minutes" & vbCr & chaine_masquee & vbCr & ex.ToString, MsgBoxStyle.Information, "OK")
                     db_D = Nothing
                     Return False
                 End If
