@@ -71,16 +71,16 @@ Module litDB
 
       Iz = -1
       cmd = New Odbc.OdbcCommand(select_String, db_D)
-      Dim MyCommand As Odbc.OdbcDataReader = cmd.ExecuteReader()
+      Dim MyReader As Odbc.OdbcDataReader = cmd.ExecuteReader()
 
       Try
-        While MyCommand.Read()
+        While MyReader.Read()
           Iz += 1
           ReDim Preserve DataRecord_Jour(Iz)
           DataRecord_Jour(Iz) = New _Datarecord_Jour
           Try
             With DataRecord_Jour(Iz)
-              .AMJ = MyCommand("amj").ToString()
+              .AMJ = MyReader("amj").ToString()
               ' amj must hold at least 8 characters: year in 0-3, month in 4-5, day in 6-7. A
               ' shorter value throws, the catch below logs it, and that day is not inserted.
               annee = .AMJ.Substring(0, 4)
@@ -88,26 +88,26 @@ Module litDB
               jour = .AMJ.Substring(6, 2)
               .recdateTZ = .AMJ & "0000"
               .recdateUTC = DatTZ2DatUTC(annee, mois, jour)
-              .Tstamp = MyCommand("tstamp")
-              .gMax_T1.valeur = MyCommand("Max_T1") 'maxima
-              .gMin_T1.valeur = MyCommand("Min_T1").ToString() 'minima
-              .gMax_H1.valeur = MyCommand("Max_H1")  'maxima
-              .gMin_H1.valeur = MyCommand("Min_H1").ToString() 'minima
+              .Tstamp = MyReader("tstamp")
+              .gMax_T1.valeur = MyReader("Max_T1") 'maxima
+              .gMin_T1.valeur = MyReader("Min_T1").ToString() 'minima
+              .gMax_H1.valeur = MyReader("Max_H1")  'maxima
+              .gMin_H1.valeur = MyReader("Min_H1").ToString() 'minima
 
-              .gMax_T2.valeur = MyCommand("Max_T2") 'maxima
-              .gMin_T2.valeur = MyCommand("Min_T2").ToString() 'minima
-              .gMax_H2.valeur = MyCommand("Max_H2")  'maxima
-              .gMin_H2.valeur = MyCommand("Min_H2").ToString() 'minima
+              .gMax_T2.valeur = MyReader("Max_T2") 'maxima
+              .gMin_T2.valeur = MyReader("Min_T2").ToString() 'minima
+              .gMax_H2.valeur = MyReader("Max_H2")  'maxima
+              .gMin_H2.valeur = MyReader("Min_H2").ToString() 'minima
 
-              .gMax_T3.valeur = MyCommand("Max_T3") 'maxima
-              .gMin_T3.valeur = MyCommand("Min_T3").ToString() 'minima
-              .gMax_H3.valeur = MyCommand("Max_H3")  'maxima
-              .gMin_H3.valeur = MyCommand("Min_H3").ToString() 'minima
+              .gMax_T3.valeur = MyReader("Max_T3") 'maxima
+              .gMin_T3.valeur = MyReader("Min_T3").ToString() 'minima
+              .gMax_H3.valeur = MyReader("Max_H3")  'maxima
+              .gMin_H3.valeur = MyReader("Min_H3").ToString() 'minima
 
-              .gMax_T4.valeur = MyCommand("Max_T4") 'maxima
-              .gMin_T4.valeur = MyCommand("Min_T4").ToString() 'minima
-              .gMax_H4.valeur = MyCommand("Max_H4")  'maxima
-              .gMin_H4.valeur = MyCommand("Min_H4").ToString() 'minima
+              .gMax_T4.valeur = MyReader("Max_T4") 'maxima
+              .gMin_T4.valeur = MyReader("Min_T4").ToString() 'minima
+              .gMax_H4.valeur = MyReader("Max_H4")  'maxima
+              .gMin_H4.valeur = MyReader("Min_H4").ToString() 'minima
 
               ' These lookups read DataRecord_Jour(Iz) through the module-level Iz, not through
               ' the amj argument, so Iz must point at the current day. They must also run before
@@ -139,7 +139,7 @@ Module litDB
         Log(Now.ToString & "Lecture data " & vbCr & select_String & vbCr & ex.ToString)
         Dim s As String = "ff"
       End Try
-    MyCommand.Close()
+    MyReader.Close()
     Return True
   End Function
   ''' <summary>
@@ -250,8 +250,7 @@ Module litDB
       End Try
   End Sub
   ''' <summary>
-  ''' Same lookup as H_minmax_H1, for probe 4 moisture. Unlike the others, the first Encode and
-  ''' command creation sit outside the Try, so errors there are not caught here.
+  ''' Same lookup as H_minmax_H1, for probe 4 moisture.
   ''' </summary>
   Private Sub H_minmax_H4(amj As String)
       Dim SQ = "select recdatetz,tstamp from data a where amj ='" & amj & "' and soil4moisture = '" & VN(DataRecord_Jour(Iz).gMax_H4.valeur, 0) & "' limit 1 ;"

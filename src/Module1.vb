@@ -63,7 +63,7 @@ Module Module1
     Public jour As String
     Public Iz As Integer
     Public xInit As Integer
-    Public x As Integer ' compteur de ligne importée
+    Public x As Integer ' secondes restantes du compte à rebours
     ''' <summary>
     ''' AJOUT, MODIF and SUPPRIME are the dwMessage values for Shell_NotifyIcon.
     ''' </summary>

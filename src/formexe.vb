@@ -925,19 +925,19 @@ Public Class formexe
     ''' connection is closed again.
     ''' </summary>
     Public Function Test_Connection() As Boolean
-        Dim Texte_Cib = False
+        Dim Connexion_ok = False
         If Not (Valide_entree()) Then
-            Return Texte_Cib
+            Return Connexion_ok
         End If
         If Not (D_Connexion_db()) Then
         Else
             If db_D.State = ConnectionState.Open Then
-                Texte_Cib = True
+                Connexion_ok = True
                 D_DéConnexion_db()
             End If
         End If
 
-        Return Texte_Cib
+        Return Connexion_ok
     End Function
     ''' <summary>
     ''' The tray icon is removed and the settings are saved before exit. Errors are ignored so that
