@@ -39,7 +39,6 @@ Module litDB
       ' Lets the label repaint before the long rebuild starts.
       Application.DoEvents()
     Catch ex As Exception
-      Dim s = "ff"
     End Try
 
     Try
@@ -49,7 +48,6 @@ Module litDB
       cmd = New Odbc.OdbcCommand(sr, db_D)
       cmd.ExecuteNonQuery()
     Catch ex As Exception
-      Dim s = "ff"
     End Try
     Try
       ' This is a session setting, so it only affects later statements sent on this same
@@ -59,7 +57,6 @@ Module litDB
       cmd = New Odbc.OdbcCommand(sr, db_D)
       cmd.ExecuteNonQuery()
     Catch ex As Exception
-      Dim s = "ff"
     End Try
     ' Iz starts at -1, so the first row read reuses slot 0. If no day is returned, the array still
     ' holds one empty element.
@@ -129,7 +126,6 @@ Module litDB
             ' A failure here skips the rest of this day, including its insert, but the record
             ' stays in the array and the loop goes on to the next day.
             Log(Now.ToString & "Récup des champs data " & vbCr & ex.ToString)
-            Dim S = "ff"
           End Try
           ' Keeps the form responsive between days.
           Application.DoEvents()
@@ -137,7 +133,6 @@ Module litDB
       Catch ex As Exception
         ' A failure in Read itself ends the whole loop; days already inserted are kept.
         Log(Now.ToString & "Lecture data " & vbCr & select_String & vbCr & ex.ToString)
-        Dim s As String = "ff"
       End Try
     MyReader.Close()
     Return True
@@ -179,7 +174,6 @@ Module litDB
 
 
       Catch ex As Exception
-        Dim s = "ff"
         Reader.Close()
       End Try
   End Sub
@@ -212,7 +206,6 @@ Module litDB
         Reader.Close()
 
       Catch ex As Exception
-        Dim s = "ff"
         Reader.Close()
       End Try
   End Sub
@@ -245,7 +238,6 @@ Module litDB
         Reader.Close()
 
       Catch ex As Exception
-        Dim s = "ff"
         Reader.Close()
       End Try
   End Sub
@@ -277,7 +269,6 @@ Module litDB
       Reader.Close()
 
     Catch ex As Exception
-      Dim s = "ff"
       Reader.Close()
     End Try
   End Sub
@@ -310,7 +301,6 @@ Module litDB
       Reader.Close()
 
     Catch ex As Exception
-      Dim s = "ff"
       Reader.Close()
     End Try
   End Sub
@@ -342,7 +332,6 @@ Module litDB
       Reader.Close()
 
     Catch ex As Exception
-      Dim s = "ff"
       Reader.Close()
     End Try
   End Sub
@@ -374,7 +363,6 @@ Module litDB
       Reader.Close()
 
     Catch ex As Exception
-      Dim s = "ff"
       Reader.Close()
     End Try
   End Sub
@@ -406,7 +394,6 @@ Module litDB
       Reader.Close()
 
     Catch ex As Exception
-      Dim s = "ff"
       Reader.Close()
     End Try
   End Sub

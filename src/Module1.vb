@@ -121,7 +121,6 @@ Module Module1
     Function D_Connexion_db() As Boolean
         ' Se connecte à la bdd
         Dim ex As Exception = Nothing
-        Dim rep As MsgBoxResult
         Dim nb As Integer = 0
 
 
@@ -163,7 +162,7 @@ Recom:      Try
                     ' The password is masked before it is written to the log and shown.
                     Dim chaine_masquee As String = db_D.ConnectionString.Replace(";PWD=" & I_pw & ";", ";PWD=****;")
                     Log(Now.ToString & "Connection KO, paramètres invalides" & vbCr & chaine_masquee & vbCr & ex.ToString)
-                    rep = MsgBox("Connection KO, après 3 minutes" & vbCr & chaine_masquee & vbCr & ex.ToString, MsgBoxStyle.Information, "OK")
+                    MsgBox("Connection KO, après 3 minutes" & vbCr & chaine_masquee & vbCr & ex.ToString, MsgBoxStyle.Information, "OK")
                     db_D = Nothing
                     Return False
                 End If

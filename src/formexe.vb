@@ -127,23 +127,23 @@ Public Class formexe
     Private Function Valide_entree() As Boolean
         Dim cs As Boolean = False
         If Host.Text = "" Then
-            Dim i As MsgBoxResult = MsgBox(trad_13, vbCritical, trad_err)
+            MsgBox(trad_13, vbCritical, trad_err)
         Else
             If Port.Text = "" Then
-                Dim i As MsgBoxResult = MsgBox(trad_14, vbCritical, trad_err)
+                MsgBox(trad_14, vbCritical, trad_err)
             Else
                 If database.Text = "" Then
-                    Dim i As MsgBoxResult = MsgBox(trad_18, vbCritical, trad_err)
+                    MsgBox(trad_18, vbCritical, trad_err)
                 Else
                     If user.Text = "" Then
-                        Dim i As MsgBoxResult = MsgBox(trad_16, vbCritical, trad_err)
+                        MsgBox(trad_16, vbCritical, trad_err)
                     Else
                         Try
                             ' With no driver selected, SelectedItem is Nothing, ToString throws,
                             ' and the catch reports the missing driver.
                             Dim ss As String = Me.driver.SelectedItem.ToString
                         Catch ex As Exception
-                            Dim i As MsgBoxResult = MsgBox(trad_17, vbCritical, trad_err)
+                            MsgBox(trad_17, vbCritical, trad_err)
                             Exit Function
                         End Try
                         ' Affectation des variables output
@@ -246,7 +246,6 @@ Public Class formexe
                 Data_Names = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(currentKey).GetValueNames ' Get Names of ValueName
 
                 For Each st1 As String In Data_Names ' You can convert Registrykey to string by using "As String"
-                    Dim i As String = st1
                     ' Substring(0, 2) throws on a name shorter than two characters, and the catch
                     ' then ends the loop for the rest of that key.
                     If st1.Substring(0, 2) = "My" Then
@@ -323,8 +322,7 @@ Public Class formexe
             EspagnolToolStripMenuItem.Checked = True
 
         End If
-        Dim i As Boolean
-        i = set_lang()
+        set_lang()
     End Sub
 
 
@@ -339,11 +337,10 @@ Public Class formexe
                 I_lang = "fr"
                 AnglaisToolStripMenuItem.Checked = False
                 EspagnolToolStripMenuItem.Checked = False
-                Dim callempty As Boolean = set_lang()
+                set_lang()
 
             End If
         Catch ex As Exception
-            Dim ss As String = "ff"
         End Try
     End Sub
     Private Sub AnglaisToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles AnglaisToolStripMenuItem.Click
@@ -354,11 +351,10 @@ Public Class formexe
                 FrançaisToolStripMenuItem.Checked = False
                 EspagnolToolStripMenuItem.Checked = False
 
-                Dim callempty As Boolean = set_lang()
+                set_lang()
 
             End If
         Catch ex As Exception
-            Dim ss As String = "ff"
         End Try
     End Sub
 
@@ -370,10 +366,9 @@ Public Class formexe
                 AnglaisToolStripMenuItem.Checked = False
                 FrançaisToolStripMenuItem.Checked = False
 
-                Dim callempty As Boolean = set_lang()
+                set_lang()
             End If
         Catch ex As Exception
-            Dim ss As String = "ff"
         End Try
     End Sub
 
@@ -470,7 +465,6 @@ Public Class formexe
                 End If
             Next
         Catch ex As Exception
-            Dim ss As String = "ff"
         End Try
 
     End Sub
@@ -602,7 +596,7 @@ Public Class formexe
     End Sub
 
     Private Sub VisualiseToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles VisualiseToolStripMenuItem.Click
-        Dim x As Integer = Shell("notepad.exe " & NOAA_MIN_MAX_LOG, AppWinStyle.MaximizedFocus, False)
+        Shell("notepad.exe " & NOAA_MIN_MAX_LOG, AppWinStyle.MaximizedFocus, False)
     End Sub
 
     Private Sub EffaceToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles EffaceToolStripMenuItem.Click
@@ -611,7 +605,6 @@ Public Class formexe
         Try
             My.Computer.FileSystem.DeleteFile(NOAA_MIN_MAX_LOG, FileIO.UIOption.AllDialogs, FileIO.RecycleOption.SendToRecycleBin)
         Catch ex As Exception
-            Dim ss As String = "ff"
         End Try
 
     End Sub
@@ -748,7 +741,6 @@ Public Class formexe
             date_mois = s1.Substring(4, 2)
             Reader.Close()
         Catch ex As Exception
-            Dim ss As String = "ff"
         End Try
         Return True
     End Function
@@ -780,7 +772,6 @@ Public Class formexe
             Try
                 Reader.Close()
             Catch ex As Exception
-                Dim ss As String = "ff"
             End Try
         End Try
     End Function
@@ -851,12 +842,10 @@ Public Class formexe
     ''' The settings are saved before the test, so they are kept even if the connection fails.
     ''' </summary>
     Private Sub Button1_Click_1(sender As Object, e As EventArgs) Handles Button1.Click
-        Dim boolok As Boolean
         Ecrit_db()
         ' Affectation des variables output
-        boolok = Test_Connection()
-        If boolok Then
-            Dim i As MsgBoxResult = MsgBox("Connect. ok", vbInformation, "OK")
+        If Test_Connection() Then
+            MsgBox("Connect. ok", vbInformation, "OK")
         End If
     End Sub
 

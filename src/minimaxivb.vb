@@ -31,7 +31,6 @@ Module minimaxivb
                 Return CreateTable_minimaxi()
             End Try
         Catch ex As Exception
-            Dim qdd As String = "ff"
             Return False
         End Try
         Return True
@@ -110,7 +109,6 @@ Module minimaxivb
             cmd = New Odbc.OdbcCommand(sqlQuery, db_D)
             cmd.ExecuteNonQuery()
         Catch ex As Exception
-            Dim qdd As String = "ff"
             MsgBox("La table minimaxibis  n'a pas pu être créée !!!" & vbCr & ex.ToString, MsgBoxStyle.Critical, "Erreur critique")
             Log(Now.ToString & "La table  minimaxibis  n'a pas pu être créée !!!" & vbCr & ex.ToString)
             Return False
@@ -205,8 +203,6 @@ Module minimaxivb
         Catch ex As Exception
             ' Any failure is logged, with the full query text, and the function returns False.
             Log("Erreur enregistrement minmax !!!" & vbCr & sqlQuery & vbCr & ex.ToString)
-            Dim xquer As String = ex.Message
-            xquer = "ff"
             Return False
 
         End Try
