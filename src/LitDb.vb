@@ -87,24 +87,24 @@ Module litDB
               .recdateUTC = DatTZ2DatUTC(annee, mois, jour)
               .Tstamp = MyReader("tstamp")
               .gMax_T1.valeur = MyReader("Max_T1") 'maxima
-              .gMin_T1.valeur = MyReader("Min_T1").ToString() 'minima
+              .gMin_T1.valeur = MyReader("Min_T1") 'minima
               .gMax_H1.valeur = MyReader("Max_H1")  'maxima
-              .gMin_H1.valeur = MyReader("Min_H1").ToString() 'minima
+              .gMin_H1.valeur = MyReader("Min_H1") 'minima
 
               .gMax_T2.valeur = MyReader("Max_T2") 'maxima
-              .gMin_T2.valeur = MyReader("Min_T2").ToString() 'minima
+              .gMin_T2.valeur = MyReader("Min_T2") 'minima
               .gMax_H2.valeur = MyReader("Max_H2")  'maxima
-              .gMin_H2.valeur = MyReader("Min_H2").ToString() 'minima
+              .gMin_H2.valeur = MyReader("Min_H2") 'minima
 
               .gMax_T3.valeur = MyReader("Max_T3") 'maxima
-              .gMin_T3.valeur = MyReader("Min_T3").ToString() 'minima
+              .gMin_T3.valeur = MyReader("Min_T3") 'minima
               .gMax_H3.valeur = MyReader("Max_H3")  'maxima
-              .gMin_H3.valeur = MyReader("Min_H3").ToString() 'minima
+              .gMin_H3.valeur = MyReader("Min_H3") 'minima
 
               .gMax_T4.valeur = MyReader("Max_T4") 'maxima
-              .gMin_T4.valeur = MyReader("Min_T4").ToString() 'minima
+              .gMin_T4.valeur = MyReader("Min_T4") 'minima
               .gMax_H4.valeur = MyReader("Max_H4")  'maxima
-              .gMin_H4.valeur = MyReader("Min_H4").ToString() 'minima
+              .gMin_H4.valeur = MyReader("Min_H4") 'minima
 
               ' These lookups read DataRecord_Jour(Iz) through the module-level Iz, not through
               ' the amj argument, so Iz must point at the current day. They must also run before

@@ -6,8 +6,8 @@ Imports System.Data.Odbc
 Public Class formexe
     Private Declare Function SQLAllocEnv Lib "OdbC32.DLL" (ByRef env As Integer) As Short
     Private Declare Function SQLDataSources Lib "OdbC32.DLL" (ByVal henv As Integer, ByVal fDirection As Short, ByVal szDSN As String, ByVal cbDSNMax As Short, ByRef pcbDSN As Short, ByVal szDescription As String, ByVal cbDescriptionMax As Short, ByRef pcbDescription As Short) As Short
-    Const SQL_SUCCESS As Integer = 0&
-    Const SQL_FETCH_NEXT As Integer = 1&
+    Const SQL_SUCCESS As Integer = 0
+    Const SQL_FETCH_NEXT As Integer = 1
     Public trad_1_fr As String = "Minimaxi pour sondes agricoles"
     Public trad_2_fr As String = "Répertoire non renseigné"
     Public trad_3_fr As String = "Altitude non renseignée"
@@ -442,7 +442,7 @@ Public Class formexe
                 Console.WriteLine(ctrl.Name)
                 Dim res As New System.ComponentModel.ComponentResourceManager(GetType(formexe))
                 res.ApplyResources(ctrl, ctrl.Name, New System.Globalization.CultureInfo(lang))
-                If TypeOf ctrl Is MenuStrip Then GetMenus(DirectCast(ctrl, MenuStrip))
+                If TypeOf ctrl Is MenuStrip Then GetMenus(ctrl)
                 If TypeOf ctrl Is GroupBox Or TypeOf ctrl Is Panel Then
                     For Each sctrl As Control In ctrl.Controls
                         res.ApplyResources(sctrl, sctrl.Name, New System.Globalization.CultureInfo(lang))
@@ -584,9 +584,9 @@ Public Class formexe
         Try
             ' CurrentVersion exists only for a ClickOnce-deployed run. Otherwise it throws and the
             ' fallback message is shown.
-            Dim ss As String = "Application: " & My.Application.Info.AssemblyName.ToString & vbCrLf
+            Dim ss As String = "Application: " & My.Application.Info.AssemblyName & vbCrLf
             ss += "Version: " & My.Application.Deployment.CurrentVersion.ToString & vbCrLf
-            ss += "Path: " & System.Windows.Forms.Application.StartupPath.ToString & vbCrLf
+            ss += "Path: " & System.Windows.Forms.Application.StartupPath & vbCrLf
             ss += "Company: " & System.Windows.Forms.Application.CompanyName & vbCrLf
             ss += "Product: " & System.Windows.Forms.Application.ProductName & vbCrLf
             MessageBox.Show(ss)
